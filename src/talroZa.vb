@@ -953,6 +953,26 @@ Public Class talroZa
 
 #Region " Private Methods "
 
+  ' Number of LockUpdate(True) calls not yet balanced by LockUpdate(False).
+  Private LockCount As Integer
+
+  ''' <summary>
+  ''' True holds back the layout and redrawing of the editor, False lets it go on. The calls nest:
+  ''' the editor is redrawn once the last lock is released.
+  ''' </summary>
+  Private Sub LockUpdate(ByVal Lock As Boolean)
+    If Lock Then
+      LockCount += 1
+      If LockCount = 1 Then Me.SuspendLayout()
+    ElseIf LockCount > 0 Then
+      LockCount -= 1
+      If LockCount = 0 Then
+        Me.ResumeLayout()
+        RTF.Invalidate()
+      End If
+    End If
+  End Sub
+
   ''' <summary>
   ''' LineNumber is the 0-based first visible line. Example: first visible 10 with 25 lines draws 11
   ''' to 25, then blank rows up to 35. Each row is the font height plus one pixel, and drawing stops
