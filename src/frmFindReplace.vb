@@ -44,11 +44,11 @@ Public Class frmFindReplace
         End If
     End Sub
     Private Sub FindTextDownward()
-        ' SelectionStart is 0-based and InStr is 1-based, so +2 starts one character past the
-        ' selection start. A match selected at index 4 is skipped, and the search begins at
-        ' position 6.
-        FindStartPosition = m_CodeBox.RTF.SelectionStart + 2
-        If FindStartPosition >= m_CodeBox.RTF.Text.Length Then
+        ' SelectionStart is 0-based and InStr is 1-based, so +1 starts at the end of the selection,
+        ' or at the caret when nothing is selected. A match selected at index 4 with length 3 is
+        ' skipped, and the search begins at position 8.
+        FindStartPosition = m_CodeBox.RTF.SelectionStart + m_CodeBox.RTF.SelectionLength + 1
+        If FindStartPosition > m_CodeBox.RTF.Text.Length Then
             MessageBox.Show("Keine Einträge für """ & SearchText & """ gefunden!", "Suche beendet", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
@@ -69,11 +69,10 @@ Public Class frmFindReplace
     End Sub
 
     Private Sub FindTextUpward()
-        ' This gives InStrRev a 1-based start that lies before the current selection, so the match
-        ' already selected is not found again.
-        FindStartPosition = m_CodeBox.RTF.SelectionStart - 1
-        ' InStrRev does not accept a start of 0, so a selection at index 0 or 1 ends the search
-        ' here.
+        ' InStrRev finds only a match that ends at or before this 1-based start, the character just
+        ' before the caret or selection, so the match already selected is not found again.
+        FindStartPosition = m_CodeBox.RTF.SelectionStart
+        ' InStrRev does not accept a start of 0, so a selection at index 0 ends the search here.
         If FindStartPosition < 1 Then
             MessageBox.Show("Keine Einträge für """ & SearchText & """ gefunden!", "Suche beendet", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub

@@ -27,8 +27,8 @@ Public Class talroZa
 
   Private Sub RTF_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RTF.SelectionChanged
     ' Redraw line numbers when first visible line changes
-    Dim VisibleLine As Integer
-    If RTF_FirstVisibleLine < VisibleLine Then
+    Dim VisibleLine As Integer = FirstVisibleLine()
+    If RTF_FirstVisibleLine <> VisibleLine Then
       RTF_FirstVisibleLine = VisibleLine
       If m_Sidebar_ShowLineNumbers Then
         LockUpdate(True)
@@ -567,6 +567,7 @@ Public Class talroZa
     End Get
     Set(ByVal Value As ContextMenuStrip)
       m_TextEditor_ContextMenu = Value
+      RTF.ContextMenuStrip = Value
     End Set
   End Property
 
@@ -1023,7 +1024,7 @@ Public Class talroZa
     ' acts as regex syntax. Example: list "If;Then" with delimiter ";" gives \b(If|Then)\s*\b.
     Pattern = "\b(" & RegexKeywordList & ")\s*\b"
     RTF_Temp.Clear()
-    RTF_Temp.Text = Text
+    RTF_Temp.Text = Text & " "
     LockUpdate(True)
 
     ' The passes run in order: keywords, operators, numbers, strings, block comments, @ comments,
@@ -1041,7 +1042,7 @@ Public Class talroZa
 
       ' \| is an escaped pipe, so a literal | is one of the operator characters; the other bars
       ' separate alternatives.
-      Dim mypattern As String = "=|\|/|<|>|!|"
+      Dim mypattern As String = "=|\||/|<|>|!"
       Dim print As String = "?"
 
       ' Hier in mypattern alle Operanden einsetzen (für die der das operand Array verwendet werden soll.
@@ -1093,7 +1094,7 @@ Public Class talroZa
     End With
 
     ' Search and color single line comment when @ is before the comment
-    Pattern = "@.*" & vbCrLf
+    Pattern = "@.*"
     With RTF_Temp
       For Pos = _
             0 To Regex.Matches(.Text, Pattern, RegexOptions.RightToLeft).Count - 1
@@ -1125,7 +1126,7 @@ Public Class talroZa
           s = Mid$(RTF_Temp.Text, t, 1)
           If s = Chr(34) Then
             IsString = Not IsString
-          ElseIf s & Mid(RTF_Temp.Text, t, Len(m_TextEditor_CommentCharacter) - 1) = m_TextEditor_CommentCharacter Then
+          ElseIf s & Mid(RTF_Temp.Text, t + 1, Len(m_TextEditor_CommentCharacter) - 1) = m_TextEditor_CommentCharacter Then
             If Not IsString Then
               ' Once a marker outside quotes is found, everything from it to the end of the
               ' temporary text is colored. The selection length is the whole text, so it always
@@ -1148,10 +1149,26 @@ Public Class talroZa
         .SelectionColor = m_TextEditor_NormalTextColor
       End If
     End With
-    ' Replaces the caret's current line in the editor with the colored copy. Callers must pass the
-    ' text of that same line, or the line is overwritten with other text.
-    RTF.Select(LineStartPosition, LineLength)
-    RTF.SelectedRtf = RTF_Temp.SelectedRtf
+    ' Colors the caret's current line in the editor like the copy, run by run. Callers must pass the
+    ' text of that same line. Pasting the copy's RTF over the line mixes up the runs in Mono's
+    ' RichTextBox; the space added to the copy keeps its last character from standing alone at the
+    ' end, where Mono reads the color of the character before it.
+    Pos = LineStartPosition
+    t = 0
+    Do While t < Len(Text)
+      RTF_Temp.Select(t, 1)
+      Dim RunColor As Color = RTF_Temp.SelectionColor
+      Dim RunLength As Integer = 1
+      Do While t + RunLength < Len(Text)
+        RTF_Temp.Select(t + RunLength, 1)
+        If RTF_Temp.SelectionColor <> RunColor Then Exit Do
+        RunLength += 1
+      Loop
+      RTF.Select(Pos + t, RunLength)
+      RTF.SelectionColor = RunColor
+      t += RunLength
+    Loop
+    RTF.Select(Pos + t, 0)
 
     LockUpdate(False)
     ' Clearing Modified means the next KeyUp does not reparse until another keystroke marks the
@@ -1248,7 +1265,7 @@ Public Class talroZa
   Private Sub ContextMenu_Show(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTF.MouseDown
     On Error GoTo Fehler
 
-    Me.talroZa_MouseDown(Me.RTF, EventArgs.Empty)
+    Me.talroZa_MouseDown(Me.RTF, e)
 
     m_TextEditor_ContextMenu.Top = e.Y
     m_TextEditor_ContextMenu.Left = e.X
@@ -1277,7 +1294,6 @@ Fehler:
     Position = Me.LineNumber
 
     RTF.SelectionBackColor = cColor
-    RTF.SelectionStart = SelectedRTF
     RTF.SelectionProtected = True
   End Sub
 
