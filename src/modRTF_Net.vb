@@ -11,6 +11,8 @@ Module modRTF_Net
 
   Public Function FirstVisibleLine(ByVal Box As RichTextBox) As Integer
     FirstVisibleLine = Box.GetLineFromCharIndex(Box.GetCharIndexFromPosition(New Point(1, 1)))
+    ' A line cut off at the top is passed over, so the sidebar's first number is that of a whole line.
+    If Box.GetPositionFromCharIndex(Box.GetFirstCharIndexFromLine(FirstVisibleLine)).Y < 0 Then FirstVisibleLine += 1
   End Function
 
   Public Function LineCount(ByVal Box As RichTextBox) As Integer

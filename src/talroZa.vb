@@ -1279,8 +1279,8 @@ Fehler:
   Private Sub talroZa_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
     On Error GoTo Fehler
     ' Copies the control's ContextMenuStrip to the inner box at load; a menu assigned after load
-    ' is not copied.
-    RTF.ContextMenuStrip = Me.ContextMenuStrip
+    ' is not copied, and without one the menu given as TextEditor_ContextMenu stays.
+    If Me.ContextMenuStrip IsNot Nothing Then RTF.ContextMenuStrip = Me.ContextMenuStrip
 
 Fehler:
   End Sub
