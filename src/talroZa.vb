@@ -1302,10 +1302,14 @@ Fehler:
     ' occurrence. A Find with only a start searches to the end of the text and does not wrap.
     RTF.SelectionStart = RTF.SelectionStart + RTF.SelectionLength
 
-    ' Find returns -1 when nothing is found.
-    If RTF.Find(sText, RTF.SelectionStart, options) < 0 Then
+    ' Find returns -1 when nothing is found. RichEdit selects what it finds, Mono's RichTextBox does
+    ' not, so the match is selected here.
+    Dim nFound As Integer = RTF.Find(sText, RTF.SelectionStart, options)
+    If nFound < 0 Then
       MsgBox("Keine Einträge für """ & sText & """ gefunden!", MsgBoxStyle.Information, "Suche beendet")
       RTF.SelectionLength = 0
+    Else
+      RTF.Select(nFound, sText.Length)
     End If
 
     ' The parameterless Select gives the text box focus.
@@ -1318,10 +1322,12 @@ Fehler:
 
     RTF.SelectionStart = RTF.SelectionStart + RTF.SelectionLength
 
-    If RTF.Find(sText, RTF.SelectionStart, options) < 0 Then
+    Dim nFound As Integer = RTF.Find(sText, RTF.SelectionStart, options)
+    If nFound < 0 Then
       MsgBox("Keine Einträge für """ & sText & """ gefunden!", MsgBoxStyle.Information, "Suche beendet")
       RTF.SelectionLength = 0
     Else
+      RTF.Select(nFound, sText.Length)
       ' Only the text form of the clipboard is saved and put back afterward.
       sCurClipText = System.Windows.Forms.Clipboard.GetText
       nCurSearchPos = RTF.SelectionStart
