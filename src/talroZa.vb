@@ -958,8 +958,8 @@ Public Class talroZa
   Private LockCount As Integer
 
   ''' <summary>
-  ''' True holds back the layout and redrawing of the editor, False lets it go on. The calls nest:
-  ''' the editor is redrawn once the last lock is released.
+  ''' True holds back the layout of the editor while the code recolors, False lets it go on. The
+  ''' calls nest: the text box is redrawn once, when the last lock is released.
   ''' </summary>
   Private Sub LockUpdate(ByVal Lock As Boolean)
     If Lock Then
@@ -1005,8 +1005,8 @@ Public Class talroZa
   End Sub
 
   ''' <summary>
-  ''' Colors one line: builds a colored copy in RTF_Temp, then pastes that copy's RTF over the
-  ''' current line of the editor.
+  ''' Colors one line: builds a colored copy in RTF_Temp, then gives the current line of the editor
+  ''' the copy's colors.
   ''' </summary>
   Private Sub ParseText(ByVal Text As String)
     Dim Pattern As String
@@ -1141,7 +1141,6 @@ Public Class talroZa
     End If
 
     With RTF_Temp
-      ' The whole temporary box is selected so that SelectedRtf below returns all of it.
       .SelectAll()
       If Not Match Then
         ' Set everything to Textcolor if none found
