@@ -25,7 +25,9 @@ Module modHtmlExport
       Dim Code As String = Lines(Number)
       Dim Comment As String = ""
       Dim CommentStart As Integer = 0
-      If ColorCode And CommentCharacter <> "" Then CommentStart = InStr(Code, CommentCharacter)
+      ' The first marker outside double quotes, the rule ParseText uses: the quotes before it pair up.
+      Dim Marker As Match = Regex.Match(Code, "^(?:""[^""]*""|[^""])*?" & Regex.Escape(CommentCharacter))
+      If ColorCode And CommentCharacter <> "" And Marker.Success Then CommentStart = Marker.Length - Len(CommentCharacter) + 1
       If CommentStart > 0 Then
         Comment = Mid(Code, CommentStart)
         Code = Left(Code, CommentStart - 1)

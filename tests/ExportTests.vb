@@ -16,6 +16,12 @@ Public Class ExportTests
   End Sub
 
   <Fact>
+  Public Sub ACommentMarkerInsideAStringStartsNoComment()
+    Editor.Text = "s = ""it's"" ' note"
+    Assert.Contains("s = ""it's"" <span style=""color: #008000"">' note</span>", Editor.ConvertToHTML())
+  End Sub
+
+  <Fact>
   Public Sub ConvertToHtmlWithoutHeaderFooterOrColourIsTheEscapedText()
     Assert.Equal("If a &lt; b Then ' check" & vbCrLf & "c", Editor.ConvertToHTML(False, False, False))
   End Sub
