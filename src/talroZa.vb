@@ -65,6 +65,8 @@ Public Class talroZa
           KeyPressed = True
         Case Keys.V
           PasteFlag = True
+          ' The box pastes at the caret before KeyUp, so the recolored range starts here.
+          CurrentPosition = RTF.SelectionStart
           RTF.Modified = True
           KeyPressed = True
         Case Keys.Z
@@ -103,8 +105,8 @@ Public Class talroZa
   End Sub
 
   Private Sub RTF_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles RTF.KeyUp
-    ' StartPosition keeps the caret from the previous key up and CurrentPosition takes the new
-    ' one. ParsePastedText recolors the lines between these two.
+    ' StartPosition keeps the caret from the previous key up (from the key down for Ctrl+V) and
+    ' CurrentPosition takes the new one. ParsePastedText recolors the lines between these two.
     StartPosition = CurrentPosition
     CurrentPosition = RTF.SelectionStart
     If m_TextEditor_ColorCode Then
@@ -670,6 +672,8 @@ Public Class talroZa
     ' Snapshot before pasting so Undo can reverse the paste.
     UndoHistory = RTF.Rtf
     UndoHistoryPosition = RTF.SelectionStart
+    ' ParsePastedText recolors from here, where the paste begins.
+    CurrentPosition = RTF.SelectionStart
     ' HTML clipboard content is pasted in plain text form, so no markup or formatting from it
     ' enters the editor.
     If Clipboard.GetDataObject.GetDataPresent(DataFormats.Html, False) Then
@@ -686,6 +690,7 @@ Public Class talroZa
   Public Sub Paste(ByVal clipFormat As System.Windows.Forms.DataFormats.Format)
     UndoHistory = RTF.Rtf
     UndoHistoryPosition = RTF.SelectionStart
+    CurrentPosition = RTF.SelectionStart
     RTF.Paste(clipFormat)
     If m_TextEditor_ColorCode Then
       If IsPastedText() Then ParsePastedText(True)

@@ -44,17 +44,25 @@ Public Class ColourTests
     Assert.Equal(Color.FromName(ColorName).ToArgb(), ColorAt(Index))
   End Sub
 
+  ' The host moves the caret to the start after the last recolouring, then the lines are pasted there.
+  Private Sub MoveTheCaretAboveTheLastRecolouring(ByVal Clip As String)
+    Editor.Text = "x" & vbLf & "a long last line"
+    Editor.RecolorCode()
+    Editor.SelectText(0, 0)
+    Clipboard.SetText(Clip)
+  End Sub
+
   <Fact>
   Public Sub PasteColoursThePastedLines()
-    Clipboard.SetText("If a" & vbLf & "b = 1" & vbLf)
+    MoveTheCaretAboveTheLastRecolouring("If a" & vbLf & "b = 1" & vbLf)
     Editor.Paste()
-    Assert.Equal("If a" & vbLf & "b = 1" & vbLf, Editor.Text)
+    Assert.Equal("If a" & vbLf & "b = 1" & vbLf & "x" & vbLf & "a long last line", Editor.Text)
     Assert.Equal({Keyword, Color.SteelBlue.ToArgb()}, {ColorAt(0), ColorAt(7)})
   End Sub
 
   <Fact>
   Public Sub ControlVColoursThePastedLinesOnKeyUp()
-    Clipboard.SetText("If a" & vbLf & "b")
+    MoveTheCaretAboveTheLastRecolouring("If a" & vbLf & "b" & vbLf)
     PressControl(Keys.V, Sub() Box.Paste())
     Assert.Equal(Keyword, ColorAt(0))
   End Sub
