@@ -752,6 +752,7 @@ Public Class talroZa
   Public Sub AppendText(ByVal text As String)
     UndoHistory = RTF.Rtf
     UndoHistoryPosition = RTF.SelectionStart
+    CurrentPosition = RTF.TextLength
     RTF.AppendText(text)
     If m_TextEditor_ColorCode Then
       ParsePastedText(True)
@@ -1206,8 +1207,9 @@ Public Class talroZa
 
   ''' <summary>
   ''' Recolors every line from the line of StartPosition to the line of CurrentPosition. With True,
-  ''' both positions first move to the previous and the current caret; with False, the caller's
-  ''' values are used. A progress bar is shown at the bottom during the work and removed at the end.
+  ''' StartPosition first takes CurrentPosition, where the caller's paste or append began, and
+  ''' CurrentPosition the caret; with False, the caller's values are used. A progress bar is shown
+  ''' at the bottom during the work and removed at the end.
   ''' </summary>
   Public Sub ParsePastedText(ByVal UpdatePositionVariables As Boolean)
     Dim NewLines As Integer

@@ -69,6 +69,9 @@ Public Class ColourTests
 
   <Fact>
   Public Sub AppendTextColoursTheAppendedLines()
+    Editor.Text = "a long first line"
+    Editor.RecolorCode()
+    Editor.Text = ""
     Editor.AppendText("a" & vbLf & "If b = 1" & vbLf & "c")
     Assert.Equal({Keyword, Color.SteelBlue.ToArgb()}, {ColorAt(2), ColorAt(7)})
   End Sub
