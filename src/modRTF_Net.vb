@@ -10,9 +10,8 @@ Module modRTF_Net
   End Enum
 
   Public Function FirstVisibleLine(ByVal Box As RichTextBox) As Integer
+    ' The line at the box's top, as RichEdit gives it, even when a scroll left it partly above the box.
     FirstVisibleLine = Box.GetLineFromCharIndex(Box.GetCharIndexFromPosition(New Point(1, 1)))
-    ' A line cut off at the top is passed over, so the sidebar's first number is that of a whole line.
-    If Box.GetPositionFromCharIndex(Box.GetFirstCharIndexFromLine(FirstVisibleLine)).Y < 0 Then FirstVisibleLine += 1
   End Function
 
   Public Function LineCount(ByVal Box As RichTextBox) As Integer

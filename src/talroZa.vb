@@ -982,7 +982,7 @@ Public Class talroZa
 
   ''' <summary>
   ''' LineNumber is the 0-based first visible line. Example: first visible 10 with 25 lines draws 11
-  ''' to 25, then blank rows up to 35. Each row is the font height plus one pixel, and drawing stops
+  ''' to 25, then blank rows up to 35. Each row is as high as a line of the text box, and drawing stops
   ''' once a row would start within 15 pixels of the panel bottom.
   ''' </summary>
   Private Sub DrawLineNumber(ByVal g As System.Drawing.Graphics, ByVal LineNumber As Integer)
@@ -1004,7 +1004,7 @@ Public Class talroZa
         g.DrawString("", Me.Panel_LineNumbers.Font, m_Sidebar_Brush, 3, yPos)
       End If
       LineNumber += 1
-      yPos += Me.Panel_LineNumbers.Font.Height + 1
+      yPos += RTF.Font.Height
       If yPos > CType(Me.Panel_LineNumbers, System.Windows.Forms.ScrollableControl).DisplayRectangle.Height - 15 Then Exit Do
     Loop
 

@@ -33,6 +33,15 @@ Public Class EditorTests
   End Sub
 
   <Fact>
+  Public Sub FirstVisibleLineIsTheLineAtTheTopOfTheScrolledBox()
+    Editor.Text = String.Join(vbLf, Enumerable.Range(1, 50))
+    Send(Box, &H20A, -120 << 16) ' a notch down: the top line stands a pixel or two above the box
+    Application.DoEvents()
+    Dim Top As Integer = Box.GetPositionFromCharIndex(Box.GetFirstCharIndexFromLine(Editor.FirstVisibleLine)).Y
+    Assert.InRange(Top, 1 - Box.Font.Height, 0)
+  End Sub
+
+  <Fact>
   Public Sub MarkSyntaxGivesTheSelectionItsBackColor()
     Editor.Text = "hello world"
     Editor.SelectText(0, 5)
