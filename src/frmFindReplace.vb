@@ -129,7 +129,7 @@ Public Class frmFindReplace
     Private Sub cmdReplaceAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReplaceAll.Click
         Dim SavePos As Integer = m_CodeBox.RTF.SelectionStart
         ' Setting Text resets the caret, so the saved start is restored after recolouring.
-        m_CodeBox.RTF.Text = Replace(m_CodeBox.RTF.Text, txtFindWhat.Text, txtReplace.Text, , , CompareMethod.Binary)
+        m_CodeBox.RTF.Text = Replace(m_CodeBox.RTF.Text, txtFindWhat.Text, txtReplace.Text, , , IIf(chkReplaceMatchCase.Checked, CompareMethod.Binary, CompareMethod.Text))
         m_CodeBox.RecolorCode()
         m_CodeBox.RTF.SelectionStart = SavePos
     End Sub

@@ -700,8 +700,8 @@ Public Class talroZa
 
   Public Sub Undo()
     ' UndoHistoryPosition is set to -1 after use, so a second Undo does nothing until a new
-    ' snapshot is taken.
-    If UndoHistoryPosition <> -1 Then
+    ' snapshot is taken; nor does one before the first snapshot or after LoadFile cleared it.
+    If UndoHistoryPosition <> -1 And UndoHistory IsNot Nothing Then
       RTF.Rtf = UndoHistory
       RTF.SelectionStart = UndoHistoryPosition
       If m_Sidebar_ShowLineNumbers Then
@@ -1114,7 +1114,8 @@ Public Class talroZa
 
     ' Search and color for single line comments (e.g. "'")
     Pos = InStr(RTF_Temp.Text, m_TextEditor_CommentCharacter)
-    If Pos > 0 Then
+    ' InStr finds an empty marker at 1, but without a marker there are no comments.
+    If Pos > 0 And m_TextEditor_CommentCharacter <> "" Then
       ' Set color for every comment of a line when comment-marker found
       If Not StringDeclaration Then
         Dim StringLenght As Integer = Len(RTF_Temp.Text)
@@ -1260,6 +1261,7 @@ Public Class talroZa
     End If
     LockUpdate(False)
     Me.Controls.Remove(bwProgress)
+    bwProgress.Dispose()
   End Sub
 
 #End Region

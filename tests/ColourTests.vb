@@ -19,6 +19,13 @@ Public Class ColourTests
   End Sub
 
   <Fact>
+  Public Sub TypingWithoutACommentMarkerColoursNoComment()
+    Editor.TextEditor_CommentCharacter = ""
+    Type("x = a")
+    Assert.Equal(Normal, ColorAt(0))
+  End Sub
+
+  <Fact>
   Public Sub RecolorCodeColoursEveryLine()
     Editor.Text = "If a" & vbLf & "b = 1 ' c" & vbLf & "If"
     Editor.RecolorCode()

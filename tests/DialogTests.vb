@@ -64,13 +64,17 @@ Public Class DialogTests
 
   <Fact>
   Public Sub ReplaceDialogFindsReplacesAndReplacesAll()
-    Open("foo bar foo", 0, True)
+    Open("foo bar Foo", 0, True)
     Item(Of TextBox)("txtFindWhat").Text = "foo"
     Item(Of TextBox)("txtReplace").Text = "baz"
     Item(Of Button)("cmdReplaceFind").PerformClick()
     Item(Of Button)("cmdReplace").PerformClick()
-    Assert.Equal("baz bar foo", Editor.Text)
+    Assert.Equal("baz bar Foo", Editor.Text)
     Assert.Equal({0, 3}, Selection())
+    Item(Of CheckBox)("chkReplaceMatchCase").Checked = True
+    Item(Of Button)("cmdReplaceAll").PerformClick()
+    Assert.Equal("baz bar Foo", Editor.Text)
+    Item(Of CheckBox)("chkReplaceMatchCase").Checked = False
     Item(Of Button)("cmdReplaceAll").PerformClick()
     Assert.Equal("baz bar baz", Editor.Text)
     Item(Of Button)("cmdCancelReplace").PerformClick()

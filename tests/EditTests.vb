@@ -55,6 +55,8 @@ Public Class EditTests
     Editor.SaveFile(Rich, RichTextBoxStreamType.RichText)
     Editor.Clear()
     Editor.LoadFile(Plain, RichTextBoxStreamType.PlainText)
+    ' Loading clears the undo snapshot, so Ctrl+Z right after it keeps the loaded text.
+    PressControl(Keys.Z, Sub() Return)
     Assert.Equal("If a" & vbLf & "b", Editor.Text)
     Editor.LoadFile(Rich)
     Assert.Equal("If a" & vbLf & "b", Editor.Text.TrimEnd())
