@@ -16,7 +16,7 @@ Partial Class frmFindReplace
 
     Friend WithEvents Panel_Replace As System.Windows.Forms.Panel
     Friend WithEvents GroupBox_ReplaceDirection As System.Windows.Forms.GroupBox
-    Friend WithEvents optReplaceUp1 As System.Windows.Forms.RadioButton
+    Friend WithEvents optReplaceUp As System.Windows.Forms.RadioButton
     Friend WithEvents optReplaceDown As System.Windows.Forms.RadioButton
     Friend WithEvents chkReplaceMatchCase As System.Windows.Forms.CheckBox
     Friend WithEvents txtReplace As System.Windows.Forms.TextBox
@@ -51,7 +51,7 @@ Partial Class frmFindReplace
         Me.cmdFind = New System.Windows.Forms.Button
         Me.Panel_Replace = New System.Windows.Forms.Panel
         Me.GroupBox_ReplaceDirection = New System.Windows.Forms.GroupBox
-        Me.optReplaceUp1 = New System.Windows.Forms.RadioButton
+        Me.optReplaceUp = New System.Windows.Forms.RadioButton
         Me.optReplaceDown = New System.Windows.Forms.RadioButton
         Me.chkReplaceMatchCase = New System.Windows.Forms.CheckBox
         Me.txtReplace = New System.Windows.Forms.TextBox
@@ -173,7 +173,7 @@ Partial Class frmFindReplace
         '
         'GroupBox_ReplaceDirection
         '
-        Me.GroupBox_ReplaceDirection.Controls.Add(Me.optReplaceUp1)
+        Me.GroupBox_ReplaceDirection.Controls.Add(Me.optReplaceUp)
         Me.GroupBox_ReplaceDirection.Controls.Add(Me.optReplaceDown)
         Me.GroupBox_ReplaceDirection.Location = New System.Drawing.Point(111, 72)
         Me.GroupBox_ReplaceDirection.Name = "GroupBox_ReplaceDirection"
@@ -182,16 +182,16 @@ Partial Class frmFindReplace
         Me.GroupBox_ReplaceDirection.TabStop = False
         Me.GroupBox_ReplaceDirection.Text = "Richtung"
         '
-        'optReplaceUp1
+        'optReplaceUp
         '
-        Me.optReplaceUp1.AutoSize = True
-        Me.optReplaceUp1.Location = New System.Drawing.Point(6, 20)
-        Me.optReplaceUp1.Name = "optReplaceUp1"
-        Me.optReplaceUp1.Size = New System.Drawing.Size(66, 17)
-        Me.optReplaceUp1.TabIndex = 2
-        Me.optReplaceUp1.TabStop = True
-        Me.optReplaceUp1.Text = "A&ufwärts"
-        Me.optReplaceUp1.UseVisualStyleBackColor = True
+        Me.optReplaceUp.AutoSize = True
+        Me.optReplaceUp.Location = New System.Drawing.Point(6, 20)
+        Me.optReplaceUp.Name = "optReplaceUp"
+        Me.optReplaceUp.Size = New System.Drawing.Size(66, 17)
+        Me.optReplaceUp.TabIndex = 2
+        Me.optReplaceUp.TabStop = True
+        Me.optReplaceUp.Text = "A&ufwärts"
+        Me.optReplaceUp.UseVisualStyleBackColor = True
         '
         'optReplaceDown
         '
