@@ -133,16 +133,12 @@ Public Class frmFindReplace
         m_CodeBox.RecolorCode()
         m_CodeBox.RTF.SelectionStart = SavePos
     End Sub
-    Private Sub cmdCancelReplace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancelFind.Click
+    Private Sub cmdCancelReplace_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancelReplace.Click
         Me.Close()
     End Sub
     Private Sub txtReplace_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtReplace.TextChanged
         ' Both replace buttons stay disabled while the replacement text is empty.
         cmdReplace.Enabled = txtReplace.Text <> ""
         cmdReplaceAll.Enabled = cmdReplace.Enabled
-    End Sub
-
-    Private Sub cmdCancelReplace_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancelReplace.Click
-        Me.Close()
     End Sub
 End Class
