@@ -1048,25 +1048,19 @@ Public Class talroZa
 
       ' \| is an escaped pipe, so a literal | is one of the operator characters; the other bars
       ' separate alternatives.
-      Dim mypattern As String = "=|\||/|<|>|!"
-      Dim print As String = "?"
-
-      ' Hier in mypattern alle Operanden einsetzen (für die der das operand Array verwendet werden soll.
-      ' Ebenso hier für in print die Operanden eintragen, für die das OperationArray Anwendung finden soll!
-      Dim strOperand As String = Replace(mypattern, "|", "|")
+      Dim OperatorPattern As String = "=|\||/|<|>|!"
       ' There are no word boundaries, so every single digit gets the number color, digits inside
       ' identifiers included.
-      Dim strNumbers As String = "1|2|3|4|5|6|7|8|9|0"
-      Dim strprint As String = Replace(strNumbers, "|", "|")
+      Dim NumberPattern As String = "1|2|3|4|5|6|7|8|9|0"
 
-      For Pos = 0 To Regex.Matches(.Text, strOperand, RegexOptions.Multiline).Count - 1
-        MatchExpr = Regex.Matches(.Text, strOperand, RegexOptions.Multiline).Item(Pos)
+      For Pos = 0 To Regex.Matches(.Text, OperatorPattern, RegexOptions.Multiline).Count - 1
+        MatchExpr = Regex.Matches(.Text, OperatorPattern, RegexOptions.Multiline).Item(Pos)
         .Select(MatchExpr.Index, MatchExpr.Length)
         .SelectionColor = m_TextEditor_OperandsTextColor
         Match = True
       Next
-      For Pos = 0 To Regex.Matches(.Text, strprint, RegexOptions.Multiline).Count - 1
-        MatchExpr = Regex.Matches(.Text, strprint, RegexOptions.Multiline).Item(Pos)
+      For Pos = 0 To Regex.Matches(.Text, NumberPattern, RegexOptions.Multiline).Count - 1
+        MatchExpr = Regex.Matches(.Text, NumberPattern, RegexOptions.Multiline).Item(Pos)
         .Select(MatchExpr.Index, MatchExpr.Length)
         .SelectionColor = m_TextEditor_NumbersTextColor
         Match = True
