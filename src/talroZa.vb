@@ -1005,7 +1005,7 @@ Public Class talroZa
       End If
       LineNumber += 1
       yPos += RTF.Font.Height
-      If yPos > CType(Me.Panel_LineNumbers, System.Windows.Forms.ScrollableControl).DisplayRectangle.Height - 15 Then Exit Do
+      If yPos > Me.Panel_LineNumbers.DisplayRectangle.Height - 15 Then Exit Do
     Loop
 
   End Sub
@@ -1292,9 +1292,6 @@ Fehler:
   End Sub
 
   Public Sub usr_MarkSyntax(ByVal cColor As Color)
-    Dim Position As Integer
-    Position = Me.LineNumber
-
     RTF.SelectionBackColor = cColor
     RTF.SelectionProtected = True
   End Sub
