@@ -829,11 +829,11 @@ Public Class talroZa
     If m_TextEditor_ColorCode Then
       LockUpdate(True)
       ' The caret is saved and restored because parsing moves it.
-      Dim NP As Integer = RTF.SelectionStart
+      Dim SavePos As Integer = RTF.SelectionStart
       CurrentPosition = Len(RTF.Text)
       StartPosition = 1
       ParsePastedText(False)
-      RTF.SelectionStart = NP
+      RTF.SelectionStart = SavePos
       LockUpdate(False)
     End If
   End Sub
