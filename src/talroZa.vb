@@ -257,7 +257,7 @@ Public Class talroZa
   Private UndoFlag As Boolean
 
   '---- Used by the UndoHistory operation, replaces the
-  'default Undo capability to supply multiple undo levels.
+  'default Undo capability with one level of its own.
   '----
   Private UndoHistory As String
   Private UndoHistoryPosition As Integer
