@@ -1142,7 +1142,6 @@ Public Class talroZa
     End If
 
     With RTF_Temp
-      .SelectAll()
       If Not Match Then
         ' Set everything to Textcolor if none found
         .SelectAll()
